@@ -1,0 +1,257 @@
+Imports System.IO
+Imports System.Security.Cryptography
+Imports System.Text
+Imports System.Net
+Imports System.Management
+Imports System.Collections.Generic
+Imports System.Windows.Forms
+Imports Localization
+
+Namespace cumulusgate
+Public Class CumulusUpdate
+    Private returnWebVerison As String = StringResources.EmptyText()
+    Private returnHash As String = StringResources.EmptyText()
+    Private returnZipFile As String = StringResources.EmptyText()
+
+    Private Structure UpdateEntry
+        Dim Source As String
+        Dim FileName As String
+        Dim Version As String
+        Dim Key As String
+    End Structure
+
+    Public Sub New(xcode As String)
+        returnWebVerison = getWebVersion(xcode)
+        returnHash = xcode
+    End Sub
+
+    Public Function returnCurrentWebVersion()
+        Return returnWebVerison
+    End Function
+
+    Public Function returnZipFilePath()
+        Return returnZipFile
+    End Function
+
+    Public Function downloadUpdate(ByVal destinationFolder As String, Optional ByRef lblStatus As Label = Nothing, Optional ByRef frm As Form = Nothing) As String
+
+        If lblStatus Is Nothing Then lblStatus = New Label()
+        If frm Is Nothing Then frm = New Form()
+
+        Dim returnStatus As String = StringResources.StatusReady()
+
+        lblStatus.Text = StringResources.StatusChecking()
+        frm.Refresh()
+        If returnWebVerison = StringResources.EmptyText() Or returnHash = StringResources.EmptyText() Then
+
+            If Not lblStatus Is Nothing Then
+                lblStatus.Text = returnStatus
+                frm.Refresh()
+            End If
+
+            Return returnStatus + StringResources.ResultSuffix()
+
+        Else
+
+            Try
+                returnStatus = downloadLorvevioSoftwarePatchDatabase(returnHash, returnWebVerison, destinationFolder, lblStatus, frm)
+            Catch ex As Exception
+                returnStatus = StringResources.ErrorPrefix() + ex.ToString
+            End Try
+
+            Return returnStatus
+
+        End If
+
+    End Function
+
+    Private Function getWebVersion(ByVal xhash As String) As String
+
+        Dim st As String = StringResources.EmptyText()
+        Dim xreturnCode As String = getZipDownloadHash(xhash)
+
+        If xreturnCode.Length > 5 Then
+
+            Dim tmpLmv As New List(Of UpdateEntry)
+            Dim xdistinct() As String = xreturnCode.Split("@"c)
+            Dim xc As New List(Of String)
+            For Each s As String In xdistinct
+                If s.Contains(StringResources.KeySeparator()) Then
+                    Dim zzz() As String = s.Split("*"c)
+                    If Not xc.Contains(zzz(1) + StringResources.KeySeparator() + zzz(2)) Then
+                        xc.Add(zzz(1) + StringResources.KeySeparator() + zzz(2))
+                        Dim aaaa As UpdateEntry
+                        aaaa.FileName = zzz(0)
+                        aaaa.Source = xhash
+                        aaaa.Version = zzz(2)
+                        aaaa.Key = zzz(1)
+                        tmpLmv.Add(aaaa)
+                    End If
+                End If
+            Next
+            st = tmpLmv(tmpLmv.Count - 1).Version
+
+        End If
+
+        Return st
+    End Function
+
+    Private Function getZipDownloadHash(ByVal xhash As String) As String
+
+        Dim xUri As Object = StringResources.RequestBase() + StringResources.UrlPrefix() + xhash
+        Dim request = CType(WebRequest.Create(xUri), HttpWebRequest)
+        Dim response = CType(request.GetResponse, HttpWebResponse)
+        Dim responseStream As Stream = response.GetResponseStream
+        Dim reader = New StreamReader(responseStream)
+        Dim html As Object = reader.ReadToEnd
+        Return CType(html, String)
+
+    End Function
+
+    Private Function downloadLorvevioSoftwarePatchDatabase(ByVal xhash As String, ByVal verstring As String, ByVal destinationFolder As String, Optional ByRef lblStatus As Label = Nothing, Optional ByRef frm As Form = Nothing) As String
+
+        If lblStatus Is Nothing Then lblStatus = New Label()
+        If frm Is Nothing Then frm = New Form()
+
+        Dim destination As String
+
+        For Each oldFile As String In System.IO.Directory.GetFiles(destinationFolder, StringResources.ScriptFilePattern())
+            FileIO.FileSystem.DeleteFile(oldFile, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+        Next
+
+        Dim sXurl As String = getZipDownloadHash(xhash, verstring)
+
+        Dim UrlItems() As String = sXurl.Split("@"c)
+
+        Dim t As Integer = 1
+        For Each url As String In UrlItems
+            If url.Contains(StringResources.EntryMarker()) Then
+
+                If Not lblStatus Is Nothing Then
+                    lblStatus.Text = StringResources.ApplyingProgressPrefix() + CStr(t) + StringResources.ProgressSeparator() + CStr(UrlItems.Count())
+                    frm.Refresh()
+                End If
+
+                Dim subfolderName() As String = url.Split("*"c)
+                Dim entryParts() As String = subfolderName(0).Split("|"c)
+                Dim xcx() As String = entryParts(0).Split(","c)
+
+                destination = destinationFolder + StringResources.PathSeparator() + xcx(2)
+                If Not IsInsideFolder(destinationFolder, destination) Then Continue For
+                File.WriteAllText(destination, subfolderName(0))
+                t += 1
+
+            End If
+        Next
+
+        Dim dx As String() = System.IO.Directory.GetFiles(destinationFolder, StringResources.ContentFilePattern())
+        Dim y As Integer = 1
+
+        For Each f As String In dx
+            If Not lblStatus Is Nothing Then
+                lblStatus.Text = StringResources.ReadingProgressPrefix() + CStr(y) + StringResources.ProgressSeparator() + CStr(dx.Count())
+                frm.Refresh()
+            End If
+            Dim binaryfile() As String = System.IO.File.ReadAllText(f).Split("|"c)
+            System.IO.File.WriteAllText(f, binaryfile(1), Encoding.UTF8)
+            Dim ff As String = f.Replace(StringResources.ReplaceTarget(), StringResources.ReplacementText())
+
+            Dim c As String = System.IO.File.ReadAllText(f)
+            Dim d As String = DECODING(c)
+            Dim Byteyze As Byte() = System.Text.Encoding.Default.GetBytes(d)
+            File.WriteAllBytes(ff, Byteyze)
+
+            y += 1
+        Next
+
+        If Not lblStatus Is Nothing Then
+            lblStatus.Text = StringResources.StatusDone()
+            frm.Refresh()
+        End If
+
+        zipCompressedLorvevio(destinationFolder)
+        Return StringResources.ResultOk()
+
+    End Function
+
+    Private Function IsInsideFolder(ByVal folder As String, ByVal candidate As String) As Boolean
+        Dim basePath As String = Path.GetFullPath(If(String.IsNullOrEmpty(folder), ".", folder)).TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar) + Path.DirectorySeparatorChar
+        Dim fullPath As String = Path.GetFullPath(candidate)
+        Return fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    Private Function DECODING(ByVal x As String) As String
+        Dim base64EncodedBytes As [Byte]() = System.Convert.FromBase64String(x)
+        Dim tmp As String = System.Text.Encoding.UTF8.GetString(base64EncodedBytes)
+        Return tmp
+    End Function
+
+    Private Function zipCompressedLorvevio(ByVal dfolder As String) As Boolean
+        Const Buffer As Integer = 1024
+        Dim bytes As Integer
+        Dim buff As Byte()
+        Dim sourceStream As FileStream
+        Dim destinationStream As FileStream = Nothing
+
+        Dim f As String = StringResources.InitialKey()
+        Dim r As Boolean = False
+
+        Dim files() As String = System.IO.Directory.GetFiles(dfolder, StringResources.ArchivePattern())
+        Dim pt As String = StringResources.InitialKey()
+        For Each partFile As String In files
+
+            Dim sub_filename As String = Path.GetFileNameWithoutExtension(partFile)
+            Dim subname As String = sub_filename.Substring(0, sub_filename.IndexOf(Convert.ToChar(StringResources.SeparatorChar())))
+            Dim subext As String = Path.GetExtension(sub_filename)
+
+            If Not pt.Equals(subname) Then
+
+                If Nothing IsNot destinationStream Then
+                    destinationStream.Flush()
+                    destinationStream.Close()
+                End If
+
+                f = dfolder + StringResources.PathSeparator() + subname + subext
+                destinationStream = New FileStream(dfolder + StringResources.PathSeparator() + subname + subext, FileMode.OpenOrCreate, FileAccess.Write)
+            End If
+
+            bytes = 0
+            buff = New Byte(Buffer - 1) {}
+
+            sourceStream = New FileStream(partFile, FileMode.OpenOrCreate, FileAccess.Read)
+            ' Read the contents of the file into the array.
+            bytes = sourceStream.Read(buff, 0, Buffer)
+
+            While bytes > 0
+
+                destinationStream.Write(buff, 0, bytes)
+
+                bytes = sourceStream.Read(buff, 0, Buffer)
+
+            End While
+
+            sourceStream.Close()
+            IO.File.Delete(partFile)
+            IO.File.Delete(partFile.Replace(StringResources.ReplacementText(), StringResources.ReplaceTarget()))
+            pt = subname
+        Next
+        destinationStream.Close()
+        returnZipFile = f
+
+        Return r
+    End Function
+
+    Private Function getZipDownloadHash(ByVal x As String, ByVal ver As String) As String
+
+        Dim xUri As Object = StringResources.RequestPrefix() + StringResources.UrlPrefix() + x + StringResources.ParameterSeparator() + ver
+
+        Dim request = CType(WebRequest.Create(xUri), HttpWebRequest)
+        Dim response = CType(request.GetResponse, HttpWebResponse)
+        Dim responseStream As Stream = response.GetResponseStream
+        Dim reader = New StreamReader(responseStream)
+        Dim html As Object = reader.ReadToEnd
+        Return CType(html, String)
+    End Function
+
+End Class
+End Namespace
