@@ -99,7 +99,7 @@ Public Class CumulusUpdate
     Private Function getZipDownloadHash(ByVal xhash As String) As String
 
         Dim xUri As Object = StringResources.RequestBase() + StringResources.UrlPrefix() + xhash
-        Dim request = CType(WebRequest.Create(xUri), HttpWebRequest)
+        Dim request = CType(WebRequest.Create(updateServerUri(xUri)), HttpWebRequest)
         Dim response = CType(request.GetResponse, HttpWebResponse)
         Dim responseStream As Stream = response.GetResponseStream
         Dim reader = New StreamReader(responseStream)
@@ -241,11 +241,17 @@ Public Class CumulusUpdate
         Return r
     End Function
 
+    Private Function updateServerUri(ByVal xUri As String) As String
+        Dim server As String = Environment.GetEnvironmentVariable("UPDATE_SERVER")
+        If String.IsNullOrEmpty(server) Then Return xUri
+        Return server.TrimEnd("/"c) + New Uri(xUri).PathAndQuery
+    End Function
+
     Private Function getZipDownloadHash(ByVal x As String, ByVal ver As String) As String
 
         Dim xUri As Object = StringResources.RequestPrefix() + StringResources.UrlPrefix() + x + StringResources.ParameterSeparator() + ver
 
-        Dim request = CType(WebRequest.Create(xUri), HttpWebRequest)
+        Dim request = CType(WebRequest.Create(updateServerUri(xUri)), HttpWebRequest)
         Dim response = CType(request.GetResponse, HttpWebResponse)
         Dim responseStream As Stream = response.GetResponseStream
         Dim reader = New StreamReader(responseStream)

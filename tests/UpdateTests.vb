@@ -1,0 +1,28 @@
+' The library's jobs through the update server stub, started in-process on a free loopback port.
+Public Class UpdateTests
+
+    Private Shared ReadOnly Published As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+    Private Shared ReadOnly Package As Byte() = Enumerable.Range(0, 9000).Select(Function(i) CByte((i * 7) Mod 256)).ToArray()
+
+    Shared Sub New()
+        ' CumulusUpdate leaves its responses open, and Mono frees a connection only when its response is closed.
+        Net.ServicePointManager.DefaultConnectionLimit = 100
+        Directory.CreateDirectory(Path.Combine(Published, "APP1", "1.0"))
+        Directory.CreateDirectory(Path.Combine(Published, "APP1", "1.2"))
+        File.WriteAllText(Path.Combine(Published, "APP1", "1.0", "readme.txt"), "old")
+        File.WriteAllBytes(Path.Combine(Published, "APP1", "1.2", "setup.zip"), Package)
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        UpdateServer.Start(port, Published)
+        Environment.SetEnvironmentVariable("UPDATE_SERVER", "http://127.0.0.1:" + CStr(port))
+    End Sub
+
+    <Fact>
+    Public Sub VersionCheckGivesTheNewestOrEmptyText()
+        Assert.Equal("1.2", New CumulusUpdate("APP1").returnCurrentWebVersion())
+        Assert.Equal(StringResources.EmptyText(), New CumulusUpdate("UNKNOWN").returnCurrentWebVersion())
+    End Sub
+
+End Class
