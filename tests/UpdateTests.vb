@@ -19,10 +19,40 @@ Public Class UpdateTests
         Environment.SetEnvironmentVariable("UPDATE_SERVER", "http://127.0.0.1:" + CStr(port))
     End Sub
 
+    Private Shared Function NewFolder() As String
+        Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+    End Function
+
     <Fact>
     Public Sub VersionCheckGivesTheNewestOrEmptyText()
         Assert.Equal("1.2", New CumulusUpdate("APP1").returnCurrentWebVersion())
         Assert.Equal(StringResources.EmptyText(), New CumulusUpdate("UNKNOWN").returnCurrentWebVersion())
+    End Sub
+
+    <Fact>
+    Public Sub DownloadRejoinsThePartsIntoThePublishedFile()
+        Dim folder As String = NewFolder()
+        File.WriteAllText(Path.Combine(folder, "stale.txt"), "stale")
+        Dim lblStatus As New Label()
+        Dim update As New CumulusUpdate("APP1")
+
+        Dim result As String = update.downloadUpdate(folder, lblStatus, New Form())
+
+        Assert.Equal(StringResources.ResultOk(), result)
+        Assert.False(File.Exists(Path.Combine(folder, "stale.txt")))
+        Assert.Equal(Package, File.ReadAllBytes(update.returnZipFilePath()))
+        Assert.Equal(StringResources.StatusDone(), lblStatus.Text)
+    End Sub
+
+    <Fact>
+    Public Sub DownloadReportsNoVersionAndErrors()
+        Dim lblStatus As New Label()
+        Dim result As String = New CumulusUpdate("UNKNOWN").downloadUpdate(NewFolder(), lblStatus, New Form())
+        Assert.StartsWith(StringResources.StatusReady(), result)
+        Assert.Equal(StringResources.StatusReady(), lblStatus.Text)
+
+        Dim missing As String = Path.Combine(NewFolder(), "missing")
+        Assert.StartsWith(StringResources.ErrorPrefix(), New CumulusUpdate("APP1").downloadUpdate(missing))
     End Sub
 
 End Class

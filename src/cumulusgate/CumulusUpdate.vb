@@ -197,6 +197,7 @@ Public Class CumulusUpdate
         Dim r As Boolean = False
 
         Dim files() As String = System.IO.Directory.GetFiles(dfolder, StringResources.ArchivePattern())
+        Array.Sort(files)
         Dim pt As String = StringResources.InitialKey()
         For Each partFile As String In files
 
