@@ -10,7 +10,8 @@ Module Example
         Dim lblStatus As New Label()
         frm.Controls.Add(lblStatus)
         frm.Show()
-        Dim result As String = update.downloadUpdate(args(1), lblStatus, frm)
+        ' A full path: Mono maps the library's backslash paths only under a rooted folder.
+        Dim result As String = update.downloadUpdate(IO.Path.GetFullPath(args(1)), lblStatus, frm)
 
         Console.WriteLine("Result: " + result)
         Console.WriteLine("Label: " + lblStatus.Text)
