@@ -4,9 +4,9 @@ Public Class UpdateTests
     Private Shared ReadOnly Published As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
     Private Shared ReadOnly Package As Byte() = Enumerable.Range(0, 9000).Select(Function(i) CByte((i * 7) Mod 256)).ToArray()
 
+    Private Shared ReadOnly Server As String
+
     Shared Sub New()
-        ' CumulusUpdate leaves its responses open, and Mono frees a connection only when its response is closed.
-        Net.ServicePointManager.DefaultConnectionLimit = 100
         Directory.CreateDirectory(Path.Combine(Published, "APP1", "1.0"))
         Directory.CreateDirectory(Path.Combine(Published, "APP1", "1.2"))
         File.WriteAllText(Path.Combine(Published, "APP1", "1.0", "readme.txt"), "old")
@@ -16,7 +16,8 @@ Public Class UpdateTests
         Dim port As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
         probe.Stop()
         UpdateServer.Start(port, Published)
-        Environment.SetEnvironmentVariable("UPDATE_SERVER", "http://127.0.0.1:" + CStr(port))
+        Server = "http://127.0.0.1:" + CStr(port)
+        Environment.SetEnvironmentVariable("UPDATE_SERVER", Server)
     End Sub
 
     Private Shared Function NewFolder() As String
@@ -27,6 +28,24 @@ Public Class UpdateTests
     Public Sub VersionCheckGivesTheNewestOrEmptyText()
         Assert.Equal("1.2", New CumulusUpdate("APP1").returnCurrentWebVersion())
         Assert.Equal(StringResources.EmptyText(), New CumulusUpdate("UNKNOWN").returnCurrentWebVersion())
+
+        ' A reply with no version rows, such as a maintenance page.
+        Dim down As New Net.HttpListener()
+        down.Prefixes.Add(Server + "/down/")
+        down.Start()
+        down.BeginGetContext(Sub(ar)
+                                 Dim context As Net.HttpListenerContext = down.EndGetContext(ar)
+                                 Dim body As Byte() = Text.Encoding.UTF8.GetBytes("Down for maintenance")
+                                 context.Response.OutputStream.Write(body, 0, body.Length)
+                                 context.Response.Close()
+                             End Sub, Nothing)
+        Environment.SetEnvironmentVariable("UPDATE_SERVER", Server + "/down")
+        Try
+            Assert.Equal(StringResources.EmptyText(), New CumulusUpdate("APP1").returnCurrentWebVersion())
+        Finally
+            Environment.SetEnvironmentVariable("UPDATE_SERVER", Server)
+            down.Close()
+        End Try
     End Sub
 
     <Fact>

@@ -89,7 +89,7 @@ Public Class CumulusUpdate
                     End If
                 End If
             Next
-            st = tmpLmv(tmpLmv.Count - 1).Version
+            If tmpLmv.Count > 0 Then st = tmpLmv(tmpLmv.Count - 1).Version
 
         End If
 
@@ -104,6 +104,7 @@ Public Class CumulusUpdate
         Dim responseStream As Stream = response.GetResponseStream
         Dim reader = New StreamReader(responseStream)
         Dim html As Object = reader.ReadToEnd
+        response.Close()
         Return CType(html, String)
 
     End Function
@@ -213,7 +214,7 @@ Public Class CumulusUpdate
                 End If
 
                 f = dfolder + StringResources.PathSeparator() + subname + subext
-                destinationStream = New FileStream(dfolder + StringResources.PathSeparator() + subname + subext, FileMode.OpenOrCreate, FileAccess.Write)
+                destinationStream = New FileStream(dfolder + StringResources.PathSeparator() + subname + subext, FileMode.Create, FileAccess.Write)
             End If
 
             bytes = 0
@@ -257,6 +258,7 @@ Public Class CumulusUpdate
         Dim responseStream As Stream = response.GetResponseStream
         Dim reader = New StreamReader(responseStream)
         Dim html As Object = reader.ReadToEnd
+        response.Close()
         Return CType(html, String)
     End Function
 
