@@ -9,9 +9,9 @@ Imports Localization
 
 Namespace cumulusgate
 Public Class CumulusUpdate
-    Private returnWebVerison As String = StringResources.EmptyText()
-    Private returnHash As String = StringResources.EmptyText()
-    Private returnZipFile As String = StringResources.EmptyText()
+    Private webVersion As String = StringResources.EmptyText()
+    Private applicationCode As String = StringResources.EmptyText()
+    Private zipFilePath As String = StringResources.EmptyText()
 
     Private Structure UpdateEntry
         Dim Source As String
@@ -21,16 +21,16 @@ Public Class CumulusUpdate
     End Structure
 
     Public Sub New(xcode As String)
-        returnWebVerison = getWebVersion(xcode)
-        returnHash = xcode
+        webVersion = getWebVersion(xcode)
+        applicationCode = xcode
     End Sub
 
     Public Function returnCurrentWebVersion()
-        Return returnWebVerison
+        Return webVersion
     End Function
 
     Public Function returnZipFilePath()
-        Return returnZipFile
+        Return zipFilePath
     End Function
 
     Public Function downloadUpdate(ByVal destinationFolder As String, Optional ByRef lblStatus As Label = Nothing, Optional ByRef frm As Form = Nothing) As String
@@ -42,7 +42,7 @@ Public Class CumulusUpdate
 
         lblStatus.Text = StringResources.StatusChecking()
         frm.Refresh()
-        If returnWebVerison = StringResources.EmptyText() Or returnHash = StringResources.EmptyText() Then
+        If webVersion = StringResources.EmptyText() Or applicationCode = StringResources.EmptyText() Then
 
             If Not lblStatus Is Nothing Then
                 lblStatus.Text = returnStatus
@@ -54,7 +54,7 @@ Public Class CumulusUpdate
         Else
 
             Try
-                returnStatus = downloadLorvevioSoftwarePatchDatabase(returnHash, returnWebVerison, destinationFolder, lblStatus, frm)
+                returnStatus = downloadLorvevioSoftwarePatchDatabase(applicationCode, webVersion, destinationFolder, lblStatus, frm)
             Catch ex As Exception
                 returnStatus = StringResources.ErrorPrefix() + ex.ToString
             End Try
@@ -238,7 +238,7 @@ Public Class CumulusUpdate
             pt = subname
         Next
         destinationStream.Close()
-        returnZipFile = f
+        zipFilePath = f
 
         Return r
     End Function
