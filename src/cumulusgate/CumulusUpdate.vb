@@ -65,47 +65,46 @@ Public Class CumulusUpdate
 
     End Function
 
-    Private Function getWebVersion(ByVal xhash As String) As String
+    Private Function getWebVersion(ByVal appCode As String) As String
 
-        Dim st As String = StringResources.EmptyText()
-        Dim xreturnCode As String = getZipDownloadHash(xhash)
+        Dim newestVersion As String = StringResources.EmptyText()
+        Dim versionList As String = getVersionList(appCode)
 
-        If xreturnCode.Length > 5 Then
+        If versionList.Length > 5 Then
 
-            Dim tmpLmv As New List(Of UpdateEntry)
-            Dim xdistinct() As String = xreturnCode.Split("@"c)
-            Dim xc As New List(Of String)
-            For Each s As String In xdistinct
-                If s.Contains(StringResources.KeySeparator()) Then
-                    Dim zzz() As String = s.Split("*"c)
-                    If Not xc.Contains(zzz(1) + StringResources.KeySeparator() + zzz(2)) Then
-                        xc.Add(zzz(1) + StringResources.KeySeparator() + zzz(2))
-                        Dim aaaa As UpdateEntry
-                        aaaa.FileName = zzz(0)
-                        aaaa.Source = xhash
-                        aaaa.Version = zzz(2)
-                        aaaa.Key = zzz(1)
-                        tmpLmv.Add(aaaa)
+            Dim entries As New List(Of UpdateEntry)
+            Dim rows() As String = versionList.Split("@"c)
+            Dim seenKeys As New List(Of String)
+            For Each row As String In rows
+                If row.Contains(StringResources.KeySeparator()) Then
+                    Dim fields() As String = row.Split("*"c)
+                    If Not seenKeys.Contains(fields(1) + StringResources.KeySeparator() + fields(2)) Then
+                        seenKeys.Add(fields(1) + StringResources.KeySeparator() + fields(2))
+                        Dim entry As UpdateEntry
+                        entry.FileName = fields(0)
+                        entry.Source = appCode
+                        entry.Version = fields(2)
+                        entry.Key = fields(1)
+                        entries.Add(entry)
                     End If
                 End If
             Next
-            If tmpLmv.Count > 0 Then st = tmpLmv(tmpLmv.Count - 1).Version
+            If entries.Count > 0 Then newestVersion = entries(entries.Count - 1).Version
 
         End If
 
-        Return st
+        Return newestVersion
     End Function
 
-    Private Function getZipDownloadHash(ByVal xhash As String) As String
+    Private Function getVersionList(ByVal appCode As String) As String
 
-        Dim xUri As Object = StringResources.RequestBase() + StringResources.UrlPrefix() + xhash
-        Dim request = CType(WebRequest.Create(updateServerUri(xUri)), HttpWebRequest)
-        Dim response = CType(request.GetResponse, HttpWebResponse)
-        Dim responseStream As Stream = response.GetResponseStream
-        Dim reader = New StreamReader(responseStream)
-        Dim html As Object = reader.ReadToEnd
+        Dim address As String = StringResources.RequestBase() + StringResources.UrlPrefix() + appCode
+        Dim request = WebRequest.Create(updateServerUri(address))
+        Dim response = request.GetResponse
+        Dim reader = New StreamReader(response.GetResponseStream)
+        Dim reply As String = reader.ReadToEnd
         response.Close()
-        Return CType(html, String)
+        Return reply
 
     End Function
 
@@ -120,7 +119,7 @@ Public Class CumulusUpdate
             FileIO.FileSystem.DeleteFile(oldFile, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
         Next
 
-        Dim sXurl As String = getZipDownloadHash(xhash, verstring)
+        Dim sXurl As String = getPackageParts(xhash, verstring)
 
         Dim UrlItems() As String = sXurl.Split("@"c)
 
@@ -243,23 +242,22 @@ Public Class CumulusUpdate
         Return r
     End Function
 
-    Private Function updateServerUri(ByVal xUri As String) As String
+    Private Function updateServerUri(ByVal address As String) As String
         Dim server As String = Environment.GetEnvironmentVariable("UPDATE_SERVER")
-        If String.IsNullOrEmpty(server) Then Return xUri
-        Return server.TrimEnd("/"c) + New Uri(xUri).PathAndQuery
+        If String.IsNullOrEmpty(server) Then Return address
+        Return server.TrimEnd("/"c) + New Uri(address).PathAndQuery
     End Function
 
-    Private Function getZipDownloadHash(ByVal x As String, ByVal ver As String) As String
+    Private Function getPackageParts(ByVal appCode As String, ByVal version As String) As String
 
-        Dim xUri As Object = StringResources.RequestPrefix() + StringResources.UrlPrefix() + x + StringResources.ParameterSeparator() + ver
+        Dim address As String = StringResources.RequestPrefix() + StringResources.UrlPrefix() + appCode + StringResources.ParameterSeparator() + version
 
-        Dim request = CType(WebRequest.Create(updateServerUri(xUri)), HttpWebRequest)
-        Dim response = CType(request.GetResponse, HttpWebResponse)
-        Dim responseStream As Stream = response.GetResponseStream
-        Dim reader = New StreamReader(responseStream)
-        Dim html As Object = reader.ReadToEnd
+        Dim request = WebRequest.Create(updateServerUri(address))
+        Dim response = request.GetResponse
+        Dim reader = New StreamReader(response.GetResponseStream)
+        Dim reply As String = reader.ReadToEnd
         response.Close()
-        Return CType(html, String)
+        Return reply
     End Function
 
 End Class
