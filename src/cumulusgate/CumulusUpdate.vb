@@ -54,7 +54,7 @@ Public Class CumulusUpdate
         Else
 
             Try
-                returnStatus = downloadLorvevioSoftwarePatchDatabase(applicationCode, webVersion, destinationFolder, lblStatus, frm)
+                returnStatus = downloadLorvevioPackage(applicationCode, webVersion, destinationFolder, lblStatus, frm)
             Catch ex As Exception
                 returnStatus = StringResources.ErrorPrefix() + ex.ToString
             End Try
@@ -108,7 +108,7 @@ Public Class CumulusUpdate
 
     End Function
 
-    Private Function downloadLorvevioSoftwarePatchDatabase(ByVal xhash As String, ByVal verstring As String, ByVal destinationFolder As String, Optional ByRef lblStatus As Label = Nothing, Optional ByRef frm As Form = Nothing) As String
+    Private Function downloadLorvevioPackage(ByVal appCode As String, ByVal version As String, ByVal destinationFolder As String, Optional ByRef lblStatus As Label = Nothing, Optional ByRef frm As Form = Nothing) As String
 
         If lblStatus Is Nothing Then lblStatus = New Label()
         If frm Is Nothing Then frm = New Form()
@@ -119,49 +119,47 @@ Public Class CumulusUpdate
             FileIO.FileSystem.DeleteFile(oldFile, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
         Next
 
-        Dim sXurl As String = getPackageParts(xhash, verstring)
+        Dim packageParts As String = getPackageParts(appCode, version)
 
-        Dim UrlItems() As String = sXurl.Split("@"c)
+        Dim entries() As String = packageParts.Split("@"c)
 
-        Dim t As Integer = 1
-        For Each url As String In UrlItems
-            If url.Contains(StringResources.EntryMarker()) Then
+        Dim partNumber As Integer = 1
+        For Each entry As String In entries
+            If entry.Contains(StringResources.EntryMarker()) Then
 
                 If Not lblStatus Is Nothing Then
-                    lblStatus.Text = StringResources.ApplyingProgressPrefix() + CStr(t) + StringResources.ProgressSeparator() + CStr(UrlItems.Count())
+                    lblStatus.Text = StringResources.ApplyingProgressPrefix() + CStr(partNumber) + StringResources.ProgressSeparator() + CStr(entries.Count())
                     frm.Refresh()
                 End If
 
-                Dim subfolderName() As String = url.Split("*"c)
-                Dim entryParts() As String = subfolderName(0).Split("|"c)
-                Dim xcx() As String = entryParts(0).Split(","c)
+                Dim entryFields() As String = entry.Split("*"c)
+                Dim entryParts() As String = entryFields(0).Split("|"c)
+                Dim partHeader() As String = entryParts(0).Split(","c)
 
-                destination = destinationFolder + StringResources.PathSeparator() + xcx(2)
+                destination = destinationFolder + StringResources.PathSeparator() + partHeader(2)
                 If Not IsInsideFolder(destinationFolder, destination) Then Continue For
-                File.WriteAllText(destination, subfolderName(0))
-                t += 1
+                File.WriteAllText(destination, entryFields(0))
+                partNumber += 1
 
             End If
         Next
 
-        Dim dx As String() = System.IO.Directory.GetFiles(destinationFolder, StringResources.ContentFilePattern())
-        Dim y As Integer = 1
+        Dim contentFiles As String() = System.IO.Directory.GetFiles(destinationFolder, StringResources.ContentFilePattern())
+        Dim fileNumber As Integer = 1
 
-        For Each f As String In dx
+        For Each contentFile As String In contentFiles
             If Not lblStatus Is Nothing Then
-                lblStatus.Text = StringResources.ReadingProgressPrefix() + CStr(y) + StringResources.ProgressSeparator() + CStr(dx.Count())
+                lblStatus.Text = StringResources.ReadingProgressPrefix() + CStr(fileNumber) + StringResources.ProgressSeparator() + CStr(contentFiles.Count())
                 frm.Refresh()
             End If
-            Dim binaryfile() As String = System.IO.File.ReadAllText(f).Split("|"c)
-            System.IO.File.WriteAllText(f, binaryfile(1), Encoding.UTF8)
-            Dim ff As String = f.Replace(StringResources.ReplaceTarget(), StringResources.ReplacementText())
+            Dim contentParts() As String = System.IO.File.ReadAllText(contentFile).Split("|"c)
+            System.IO.File.WriteAllText(contentFile, contentParts(1), Encoding.UTF8)
+            Dim decodedFile As String = contentFile.Replace(StringResources.ReplaceTarget(), StringResources.ReplacementText())
 
-            Dim c As String = System.IO.File.ReadAllText(f)
-            Dim d As String = DECODING(c)
-            Dim Byteyze As Byte() = System.Text.Encoding.Default.GetBytes(d)
-            File.WriteAllBytes(ff, Byteyze)
+            Dim decodedBytes As Byte() = System.Text.Encoding.Default.GetBytes(decodeBase64Text(System.IO.File.ReadAllText(contentFile)))
+            File.WriteAllBytes(decodedFile, decodedBytes)
 
-            y += 1
+            fileNumber += 1
         Next
 
         If Not lblStatus Is Nothing Then
@@ -180,10 +178,9 @@ Public Class CumulusUpdate
         Return fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
     End Function
 
-    Private Function DECODING(ByVal x As String) As String
-        Dim base64EncodedBytes As [Byte]() = System.Convert.FromBase64String(x)
-        Dim tmp As String = System.Text.Encoding.UTF8.GetString(base64EncodedBytes)
-        Return tmp
+    Private Function decodeBase64Text(ByVal encoded As String) As String
+        Dim base64EncodedBytes As Byte() = System.Convert.FromBase64String(encoded)
+        Return System.Text.Encoding.UTF8.GetString(base64EncodedBytes)
     End Function
 
     Private Function zipCompressedLorvevio(ByVal dfolder As String) As Boolean
