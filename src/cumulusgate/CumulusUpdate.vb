@@ -167,7 +167,7 @@ Public Class CumulusUpdate
             frm.Refresh()
         End If
 
-        zipCompressedLorvevio(destinationFolder)
+        joinLorvevioParts(destinationFolder)
         Return StringResources.ResultOk()
 
     End Function
@@ -183,60 +183,58 @@ Public Class CumulusUpdate
         Return System.Text.Encoding.UTF8.GetString(base64EncodedBytes)
     End Function
 
-    Private Function zipCompressedLorvevio(ByVal dfolder As String) As Boolean
-        Const Buffer As Integer = 1024
+    Private Function joinLorvevioParts(ByVal folder As String) As Boolean
+        Const BufferSize As Integer = 1024
         Dim bytes As Integer
-        Dim buff As Byte()
+        Dim buffer As Byte()
         Dim sourceStream As FileStream
         Dim destinationStream As FileStream = Nothing
 
-        Dim f As String = StringResources.InitialKey()
-        Dim r As Boolean = False
+        Dim joinedFile As String = StringResources.InitialKey()
 
-        Dim files() As String = System.IO.Directory.GetFiles(dfolder, StringResources.ArchivePattern())
+        Dim files() As String = System.IO.Directory.GetFiles(folder, StringResources.ArchivePattern())
         Array.Sort(files)
-        Dim pt As String = StringResources.InitialKey()
+        Dim previousName As String = StringResources.InitialKey()
         For Each partFile As String In files
 
-            Dim sub_filename As String = Path.GetFileNameWithoutExtension(partFile)
-            Dim subname As String = sub_filename.Substring(0, sub_filename.IndexOf(Convert.ToChar(StringResources.SeparatorChar())))
-            Dim subext As String = Path.GetExtension(sub_filename)
+            Dim partName As String = Path.GetFileNameWithoutExtension(partFile)
+            Dim joinedName As String = partName.Substring(0, partName.IndexOf(Convert.ToChar(StringResources.SeparatorChar())))
+            Dim joinedExtension As String = Path.GetExtension(partName)
 
-            If Not pt.Equals(subname) Then
+            If Not previousName.Equals(joinedName) Then
 
-                If Nothing IsNot destinationStream Then
+                If destinationStream IsNot Nothing Then
                     destinationStream.Flush()
                     destinationStream.Close()
                 End If
 
-                f = dfolder + StringResources.PathSeparator() + subname + subext
-                destinationStream = New FileStream(dfolder + StringResources.PathSeparator() + subname + subext, FileMode.Create, FileAccess.Write)
+                joinedFile = folder + StringResources.PathSeparator() + joinedName + joinedExtension
+                destinationStream = New FileStream(joinedFile, FileMode.Create, FileAccess.Write)
             End If
 
-            bytes = 0
-            buff = New Byte(Buffer - 1) {}
+            buffer = New Byte(BufferSize - 1) {}
 
             sourceStream = New FileStream(partFile, FileMode.OpenOrCreate, FileAccess.Read)
             ' Read the contents of the file into the array.
-            bytes = sourceStream.Read(buff, 0, Buffer)
+            bytes = sourceStream.Read(buffer, 0, BufferSize)
 
             While bytes > 0
 
-                destinationStream.Write(buff, 0, bytes)
+                destinationStream.Write(buffer, 0, bytes)
 
-                bytes = sourceStream.Read(buff, 0, Buffer)
+                bytes = sourceStream.Read(buffer, 0, BufferSize)
 
             End While
 
             sourceStream.Close()
             IO.File.Delete(partFile)
             IO.File.Delete(partFile.Replace(StringResources.ReplacementText(), StringResources.ReplaceTarget()))
-            pt = subname
+            previousName = joinedName
         Next
         destinationStream.Close()
-        zipFilePath = f
+        zipFilePath = joinedFile
 
-        Return r
+        Return False
     End Function
 
     Private Function updateServerUri(ByVal address As String) As String
